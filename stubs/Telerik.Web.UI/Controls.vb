@@ -3,7 +3,7 @@
 ' updates). None of them is a naming container, so the page's script finds its controls by ID.
 
 ''' <summary>
-''' A select element. Its items live in view state; each option posts its item's index, and the
+''' A select element. Its items live in view state; each option posts its item's value, and the
 ''' selection comes from the posted form.
 ''' </summary>
 Public MustInherit Class RadSelectControl(Of T As ControlItem)
@@ -53,7 +53,7 @@ Public MustInherit Class RadSelectControl(Of T As ControlItem)
 
     Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
         For Each Item As T In ShownItems()
-            writer.AddAttribute(HtmlTextWriterAttribute.Value, Items.IndexOf(Item).ToString)
+            writer.AddAttribute(HtmlTextWriterAttribute.Value, Item.Value)
             If Item.Selected Then writer.AddAttribute(HtmlTextWriterAttribute.Selected, "selected")
             AddItemAttributesToRender(writer, Item)
             writer.RenderBeginTag(HtmlTextWriterTag.Option)
@@ -80,7 +80,8 @@ Public MustInherit Class RadSelectControl(Of T As ControlItem)
     End Sub
 
     Public Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
-        Dim PostedIndex As Integer = If(postCollection(postDataKey) Is Nothing, -1, CInt(postCollection(postDataKey)))
+        Dim PostedValue As String = postCollection(postDataKey)
+        Dim PostedIndex As Integer = If(PostedValue Is Nothing, -1, Items.FindIndex(Function(Item) Item.Value = PostedValue))
         If PostedIndex = SelectedIndex Then Return False
         SelectedIndex = PostedIndex
         Return True
