@@ -133,6 +133,8 @@ Public Class PageTests
 
         Assert.Contains("FQDN = ssl.corp.example.test,", Page.DebugOutput())
         Assert.Equal("Status: 3 account(s) found.", Page.Status())
+        ' The page keeps its directory connections open, and no other domain is reached on port 636.
+        Assert.Contains(IO.File.ReadAllLines("/proc/net/tcp").Skip(1), Function(Line) Line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(2).EndsWith(":027C"))
     End Sub
 
     <Fact>

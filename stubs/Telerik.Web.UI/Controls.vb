@@ -145,7 +145,7 @@ Public Class RadListBox
     End Function
 
     Protected Overrides Sub AddItemAttributesToRender(ByVal writer As HtmlTextWriter, ByVal Item As RadListBoxItem)
-        If Item.ImageUrl <> "" Then writer.AddAttribute(HtmlTextWriterAttribute.Style, "background: url(" + ResolveClientUrl(Item.ImageUrl) + ") no-repeat left center; padding-left: 16px;")
+        If Item.ImageUrl <> "" Then writer.AddAttribute(HtmlTextWriterAttribute.Style, "background-image: url(" + ResolveClientUrl(Item.ImageUrl) + "); background-repeat: no-repeat; background-position: left center; padding-left: 16px;")
     End Sub
 
     Protected Overrides Sub OnSelectedIndexChanged()
