@@ -1,5 +1,5 @@
-' The page's data layer: its queries on the database that the connection string
-' "PasswordstateConnectionString" names.
+' The page's data layer: its queries on the database of the connection string that
+' GetUsersNetBIOSDomain reads.
 
 Namespace Passwordstate
 
