@@ -33,21 +33,27 @@ Namespace System.DirectoryServices.AccountManagement
         ''' <summary>
         ''' The object at DistinguishedName if it matches Filter, else Nothing.
         ''' </summary>
-        Friend Function Read(ByVal DistinguishedName As String, ByVal Filter As String) As PropertyCollection
+        Friend Function Read(ByVal DistinguishedName As String, ByVal Filter As String) As DirectoryEntry
             Dim Found As List(Of LdapEntry) = Root.Relative(DistinguishedName).Search(Filter, SearchScope.Base, 0, 0)
-            Return If(Found.Count = 0, Nothing, New PropertyCollection(Found(0)))
+            Return If(Found.Count = 0, Nothing, Root.Relative(Found(0)))
         End Function
     End Class
 
     Public MustInherit Class Principal
-        Friend ReadOnly Properties As PropertyCollection
+        Private ReadOnly Entry As DirectoryEntry
 
         Public ReadOnly Property Context As PrincipalContext
 
-        Friend Sub New(ByVal Context As PrincipalContext, ByVal Properties As PropertyCollection)
+        Friend Sub New(ByVal Context As PrincipalContext, ByVal Entry As DirectoryEntry)
             Me.Context = Context
-            Me.Properties = Properties
+            Me.Entry = Entry
         End Sub
+
+        Friend ReadOnly Property Properties As PropertyCollection
+            Get
+                Return Entry.Properties
+            End Get
+        End Property
 
         Public ReadOnly Property DistinguishedName As String
             Get
@@ -77,15 +83,15 @@ Namespace System.DirectoryServices.AccountManagement
         End Property
 
         Public Function GetUnderlyingObject() As Object
-            Return Context.Root.Relative(DistinguishedName)
+            Return Entry
         End Function
     End Class
 
     Public Class GroupPrincipal
         Inherits Principal
 
-        Friend Sub New(ByVal Context As PrincipalContext, ByVal Properties As PropertyCollection)
-            MyBase.New(Context, Properties)
+        Friend Sub New(ByVal Context As PrincipalContext, ByVal Entry As DirectoryEntry)
+            MyBase.New(Context, Entry)
         End Sub
 
         ''' <summary>
@@ -93,7 +99,7 @@ Namespace System.DirectoryServices.AccountManagement
         ''' </summary>
         Public Shared Function FindByIdentity(ByVal context As PrincipalContext, ByVal identityValue As String) As GroupPrincipal
             Dim Found As List(Of LdapEntry) = context.Root.Search("(&(objectClass=group)(objectSid=" + identityValue + "))", SearchScope.Subtree, 0, 0)
-            Return If(Found.Count = 0, Nothing, New GroupPrincipal(context, New PropertyCollection(Found(0))))
+            Return If(Found.Count = 0, Nothing, New GroupPrincipal(context, context.Root.Relative(Found(0))))
         End Function
 
         ''' <summary>
@@ -110,12 +116,12 @@ Namespace System.DirectoryServices.AccountManagement
             If Not Group.Properties.Contains("member") Then Return
             For Each MemberDN As String In Group.Properties("member")
                 If Seen.Add(MemberDN) Then
-                    Dim MemberProperties As PropertyCollection = Context.Read(MemberDN, "(objectClass=*)")
-                    If MemberProperties("objectClass").Contains("group") Then
-                        Dim NestedGroup As New GroupPrincipal(Context, MemberProperties)
+                    Dim Member As DirectoryEntry = Context.Read(MemberDN, "(objectClass=*)")
+                    If Member.Properties("objectClass").Contains("group") Then
+                        Dim NestedGroup As New GroupPrincipal(Context, Member)
                         If Recursive Then AddMembers(NestedGroup, True, Members, Seen) Else Members.Add(NestedGroup)
                     Else
-                        Members.Add(New UserPrincipal(Context, MemberProperties))
+                        Members.Add(New UserPrincipal(Context, Member))
                     End If
                 End If
             Next
@@ -125,15 +131,15 @@ Namespace System.DirectoryServices.AccountManagement
     Public Class UserPrincipal
         Inherits Principal
 
-        Friend Sub New(ByVal Context As PrincipalContext, ByVal Properties As PropertyCollection)
-            MyBase.New(Context, Properties)
+        Friend Sub New(ByVal Context As PrincipalContext, ByVal Entry As DirectoryEntry)
+            MyBase.New(Context, Entry)
         End Sub
 
         ''' <summary>
         ''' The user at the distinguished name identityValue; Nothing when that object is no user.
         ''' </summary>
         Public Shared Function FindByIdentity(ByVal context As PrincipalContext, ByVal identityType As IdentityType, ByVal identityValue As String) As UserPrincipal
-            Dim Found As PropertyCollection = context.Read(identityValue, "(objectClass=user)")
+            Dim Found As DirectoryEntry = context.Read(identityValue, "(objectClass=user)")
             Return If(Found Is Nothing, Nothing, New UserPrincipal(context, Found))
         End Function
 

@@ -57,6 +57,15 @@ Namespace System.DirectoryServices
             Return New DirectoryEntry("LDAP://" + Host + "/" + DistinguishedName, UserName, Password, AuthenticationType)
         End Function
 
+        ''' <summary>
+        ''' The entry of an object that a search found, holding the attributes read with it.
+        ''' </summary>
+        Friend Function Relative(ByVal Found As LdapEntry) As DirectoryEntry
+            Dim FoundEntry As DirectoryEntry = Relative(Found.DN)
+            FoundEntry.LoadedProperties = New PropertyCollection(Found)
+            Return FoundEntry
+        End Function
+
         Friend Function Search(ByVal Filter As String, ByVal Scope As SearchScope, ByVal PageSize As Integer, ByVal ServerTimeLimit As Integer) As List(Of LdapEntry)
             Return Ldap.Search(Host, (AuthenticationType And AuthenticationTypes.SecureSocketsLayer) <> 0, UserName, Password, Path.Substring("LDAP://".Length + Host.Length).TrimStart("/"c), Scope, Filter, PageSize, ServerTimeLimit)
         End Function
@@ -86,7 +95,7 @@ Namespace System.DirectoryServices
         End Sub
 
         Public Function FindAll() As List(Of SearchResult)
-            Return SearchRoot.Search(Filter, SearchScope, PageSize, CInt(Math.Max(0, ServerTimeLimit.TotalSeconds))).ConvertAll(Function(Entry) New SearchResult(SearchRoot.Relative(Entry.DN), New PropertyCollection(Entry)))
+            Return SearchRoot.Search(Filter, SearchScope, PageSize, CInt(Math.Max(0, ServerTimeLimit.TotalSeconds))).ConvertAll(Function(Found) New SearchResult(SearchRoot.Relative(Found)))
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -96,12 +105,15 @@ Namespace System.DirectoryServices
     Public Class SearchResult
         Private ReadOnly Entry As DirectoryEntry
 
-        Public ReadOnly Property Properties As PropertyCollection
-
-        Friend Sub New(ByVal Entry As DirectoryEntry, ByVal Properties As PropertyCollection)
+        Friend Sub New(ByVal Entry As DirectoryEntry)
             Me.Entry = Entry
-            Me.Properties = Properties
         End Sub
+
+        Public ReadOnly Property Properties As PropertyCollection
+            Get
+                Return Entry.Properties
+            End Get
+        End Property
 
         Public Function GetDirectoryEntry() As DirectoryEntry
             Return Entry
