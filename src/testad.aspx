@@ -21,7 +21,6 @@
             items.clear();
             return true;
         }
-    }
     
     function doSomething() {
         listBox1 = $find("<%= SecurityGroupListBox.ClientID %>");

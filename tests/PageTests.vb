@@ -53,6 +53,10 @@ Public Class PageTests
     <Fact>
     Public Sub Search_ListsTheMatchingGroupsByNameWithTheirSids()
         Dim Page As PageSession = OpenedPage()
+        ' The inline script that defines the search button's client handler closes each brace it opens.
+        Dim InlineScript As String = Regex.Match(Page.Html, "//<!\[CDATA\[(.*?)//\]\]>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Contains("function searchButtonClicked()", InlineScript)
+        Assert.Equal(InlineScript.Count(Function(C) C = "{"c), InlineScript.Count(Function(C) C = "}"c))
 
         Page.Search("Finance")
 

@@ -74,7 +74,7 @@ Namespace ASP
         Private Sub RenderRadCodeBlock1(ByVal writer As HtmlTextWriter, ByVal container As Control)
             writer.Write(vbCrLf & vbCrLf & "    <script type=""text/javascript"">" & vbCrLf & "        " & vbCrLf & "        //<![CDATA[" & vbCrLf & "    function searchButtonClicked() {" & vbCrLf & "        var list = $find(""")
             writer.Write(SecurityGroupListBox.ClientID)
-            writer.Write(""");" & vbCrLf & "            var items = list.get_items();" & vbCrLf & "            items.clear();" & vbCrLf & "            return true;" & vbCrLf & "        }" & vbCrLf & "    }" & vbCrLf & "    " & vbCrLf & "    function doSomething() {" & vbCrLf & "        listBox1 = $find(""")
+            writer.Write(""");" & vbCrLf & "            var items = list.get_items();" & vbCrLf & "            items.clear();" & vbCrLf & "            return true;" & vbCrLf & "        }" & vbCrLf & "    " & vbCrLf & "    function doSomething() {" & vbCrLf & "        listBox1 = $find(""")
             writer.Write(SecurityGroupListBox.ClientID)
             writer.Write(""");" & vbCrLf & "        }" & vbCrLf & vbCrLf & "    //]]>" & vbCrLf & "    </script>" & vbCrLf & "                " & vbCrLf & "        ")
         End Sub
