@@ -159,22 +159,26 @@ Partial Class admin_securitygroups_testad
                         SecurityGroupWildcard = SecurityGroupWildcard.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
                         deSearch.Filter = "(&(objectClass=group)(cn=*" + SecurityGroupWildcard + "*))"
 
-                        For Each Result As System.DirectoryServices.SearchResult In deSearch.FindAll
+                        Using Results As SearchResultCollection = deSearch.FindAll
+                            For Each Result As System.DirectoryServices.SearchResult In Results
 
-                            Authfound = True
+                                Authfound = True
 
-                            ' The binary objectSID becomes its "S-1-5-..." string form and is
-                            ' stored as the list item value. FindByIdentity later looks the group
-                            ' up by that string.
-                            Dim ObjectSID As New System.Security.Principal.SecurityIdentifier(CType(Result.Properties("objectSID")(0), Byte()), 0)
-                            Dim ObjectSIDString As String = ObjectSID.ToString
+                                ' The binary objectSID becomes its "S-1-5-..." string form and is
+                                ' stored as the list item value. FindByIdentity later looks the group
+                                ' up by that string.
+                                Dim ObjectSID As New System.Security.Principal.SecurityIdentifier(CType(Result.Properties("objectSID")(0), Byte()), 0)
+                                Dim ObjectSIDString As String = ObjectSID.ToString
 
 
-                            Dim SecurityGroupRadListBoxItem As New Telerik.Web.UI.RadListBoxItem(Result.GetDirectoryEntry.Properties("name").Value.ToString, ObjectSIDString)
-                            SecurityGroupRadListBoxItem.ImageUrl = "~/images/securitygroups_12x12.png"
-                            SecurityGroupListBox.Items.Add(SecurityGroupRadListBoxItem)
+                                Using ResultEntry As DirectoryEntry = Result.GetDirectoryEntry
+                                    Dim SecurityGroupRadListBoxItem As New Telerik.Web.UI.RadListBoxItem(ResultEntry.Properties("name").Value.ToString, ObjectSIDString)
+                                    SecurityGroupRadListBoxItem.ImageUrl = "~/images/securitygroups_12x12.png"
+                                    SecurityGroupListBox.Items.Add(SecurityGroupRadListBoxItem)
+                                End Using
 
-                        Next
+                            Next
+                        End Using
 
                     End Using
                 End Using
@@ -223,8 +227,8 @@ Partial Class admin_securitygroups_testad
 
     Sub QuerySecurityGroupMembership(ByVal strSecurityGroup As String, ByVal FQDN As String, ByVal ObjectSID As String, ByVal LDAP As String)
 
-        ' Declared once for the whole member loop. A skipped or absent attribute leaves the
-        ' previous member's value in the output line.
+        ' Declared once for the whole member loop. An attribute skipped through "Ignore" stays
+        ' empty.
         Dim strDisplayName As String = ""
         Dim strDepartment As String = ""
         Dim strUserName As String = ""
@@ -284,8 +288,8 @@ Partial Class admin_securitygroups_testad
                             If Request.QueryString("Ignore") <> "EmailAddress" Then strEmailAddress = user.EmailAddress
 
                             Dim underlyingObject As DirectoryEntry = TryCast(user.GetUnderlyingObject, DirectoryEntry)
-                            If underlyingObject.Properties.Contains("department") Then strDepartment = underlyingObject.Properties("department").Value.ToString
-                            If underlyingObject.Properties.Contains("physicalDeliveryOfficeName") Then strPhysicalDeliveryOfficeName = underlyingObject.Properties("physicalDeliveryOfficeName").Value.ToString
+                            If underlyingObject.Properties.Contains("department") Then strDepartment = underlyingObject.Properties("department").Value.ToString Else strDepartment = ""
+                            If underlyingObject.Properties.Contains("physicalDeliveryOfficeName") Then strPhysicalDeliveryOfficeName = underlyingObject.Properties("physicalDeliveryOfficeName").Value.ToString Else strPhysicalDeliveryOfficeName = ""
 
                             Dim UserAccountEnabled As Boolean = True
 
@@ -314,6 +318,7 @@ Partial Class admin_securitygroups_testad
 
                             DebugCounter += 1
                             DebugLabel.Text += "<strong>Debug " + DebugCounter.ToString + ": UserName=" + HttpUtility.HtmlEncode(strUserName) + ", GivenName=" + HttpUtility.HtmlEncode(strGivenName) + ", Surname=" + HttpUtility.HtmlEncode(strSurname) + ", EmailAddress=" + HttpUtility.HtmlEncode(strEmailAddress) + ", DisplayName = " + HttpUtility.HtmlEncode(strDisplayName) + ", SamAccountName = " + HttpUtility.HtmlEncode(strSamAccountName) + ", Department = " + HttpUtility.HtmlEncode(strDepartment) + ", Office = " + HttpUtility.HtmlEncode(strPhysicalDeliveryOfficeName) + ", Account Enabled = " + UserAccountEnabled.ToString + "</strong><br><br>"
+                            user.Dispose()
 
                         Else
 
@@ -324,9 +329,12 @@ Partial Class admin_securitygroups_testad
 
                     End If
 
+                    member.Dispose()
+
                 Next
 
             End Using
+            oGroup.Dispose()
 
         Else
 
@@ -339,6 +347,7 @@ Partial Class admin_securitygroups_testad
         ' returned Nothing.
         StatusLabel.Text = "Status: " & AccountCount & " account(s) found."
         ReadADDomains.Dispose()
+        ctx.Dispose()
 
     End Sub
 

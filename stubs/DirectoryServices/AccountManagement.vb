@@ -20,6 +20,8 @@ Namespace System.DirectoryServices.AccountManagement
     ''' A domain reached at "host[:port]", under its default naming context or under container.
     ''' </summary>
     Public Class PrincipalContext
+        Implements IDisposable
+
         Friend ReadOnly Root As DirectoryEntry
 
         Public Sub New(ByVal contextType As ContextType, ByVal name As String, ByVal userName As String, ByVal password As String)
@@ -37,9 +39,14 @@ Namespace System.DirectoryServices.AccountManagement
             Dim Found As List(Of LdapEntry) = Root.Relative(DistinguishedName).Search(Filter, SearchScope.Base, 0, 0)
             Return If(Found.Count = 0, Nothing, Root.Relative(Found(0)))
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public MustInherit Class Principal
+        Implements IDisposable
+
         Private ReadOnly Entry As DirectoryEntry
 
         Public ReadOnly Property Context As PrincipalContext
@@ -85,6 +92,9 @@ Namespace System.DirectoryServices.AccountManagement
         Public Function GetUnderlyingObject() As Object
             Return Entry
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
     End Class
 
     Public Class GroupPrincipal

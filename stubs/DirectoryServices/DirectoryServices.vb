@@ -94,9 +94,19 @@ Namespace System.DirectoryServices
             Me.SearchRoot = searchRoot
         End Sub
 
-        Public Function FindAll() As List(Of SearchResult)
-            Return SearchRoot.Search(Filter, SearchScope, PageSize, CInt(Math.Max(0, ServerTimeLimit.TotalSeconds))).ConvertAll(Function(Found) New SearchResult(SearchRoot.Relative(Found)))
+        Public Function FindAll() As SearchResultCollection
+            Dim Results As New SearchResultCollection
+            Results.AddRange(SearchRoot.Search(Filter, SearchScope, PageSize, CInt(Math.Max(0, ServerTimeLimit.TotalSeconds))).ConvertAll(Function(Found) New SearchResult(SearchRoot.Relative(Found))))
+            Return Results
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
+    End Class
+
+    Public Class SearchResultCollection
+        Inherits List(Of SearchResult)
+        Implements IDisposable
 
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
