@@ -46,8 +46,7 @@ Partial Class admin_securitygroups_testad
 
     Sub QueryPrivilegedAccountCredentials(PrivilegedAccountID As String)
 
-        Dim PrivilegedAccountTable As New DataTable
-        PrivilegedAccountTable = Passwordstate.PrivilegedAccount.QueryPrivilegedAccount(PrivilegedAccountID, "", True)
+        Dim PrivilegedAccountTable As DataTable = Passwordstate.PrivilegedAccount.QueryPrivilegedAccount(PrivilegedAccountID, "", True)
 
         ' With several rows the last one wins; with none the session keeps whatever credentials it
         ' held before.
@@ -68,14 +67,13 @@ Partial Class admin_securitygroups_testad
         Dim strDefaultDomain As String = ""
 
         Dim Counter As Int32 = 0
-        Dim ReadADDomains As New DataTable
         Dim DefaultDomain As String = ""
 
-        ReadADDomains = Passwordstate.ActiveDirectory.QueryADDomains("", "", "True")
+        Dim ReadADDomains As DataTable = Passwordstate.ActiveDirectory.QueryADDomains("", "", "True")
 
         If ReadADDomains.Rows.Count = 0 Then
 
-            HttpContext.Current.Session("FunctionCall") = "Page = " + Page.Request.Url.AbsolutePath + ", Method = " + System.Reflection.MethodBase.GetCurrentMethod().Name.ToString
+            HttpContext.Current.Session("FunctionCall") = "Page = " + Page.Request.Url.AbsolutePath + ", Method = " + System.Reflection.MethodBase.GetCurrentMethod().Name
             ' False does not end the request; the code below the If still runs with an empty combo
             ' box.
             Response.Redirect("/error/recordnotfound.aspx", False)
@@ -121,12 +119,11 @@ Partial Class admin_securitygroups_testad
             Try
 
                 Dim Authfound As Boolean = False
-                Dim LDAP As String = "True"
                 Dim AuthType As Int32 = 1
                 Dim ADDomainFQDN As String = ADDomainComboBox.SelectedItem.Text
                 Dim ADDomainLDAP As String = Me.ADDomainLDAP.Text
 
-                LDAP = ADDomainComboBox.SelectedItem.Attributes("LDAP").ToString
+                Dim LDAP As String = ADDomainComboBox.SelectedItem.Attributes("LDAP").ToString
                 If LDAP = "False" Then
                     AuthType = 2
                     ADDomainFQDN += ":636"
@@ -167,8 +164,7 @@ Partial Class admin_securitygroups_testad
                                 ' The binary objectSID becomes its "S-1-5-..." string form and is
                                 ' stored as the list item value. FindByIdentity later looks the group
                                 ' up by that string.
-                                Dim ObjectSID As New System.Security.Principal.SecurityIdentifier(CType(Result.Properties("objectSID")(0), Byte()), 0)
-                                Dim ObjectSIDString As String = ObjectSID.ToString
+                                Dim ObjectSIDString As String = New System.Security.Principal.SecurityIdentifier(CType(Result.Properties("objectSID")(0), Byte()), 0).ToString
 
 
                                 Using ResultEntry As DirectoryEntry = Result.GetDirectoryEntry
@@ -192,9 +188,9 @@ Partial Class admin_securitygroups_testad
             Catch ex As Exception
 
                 ' The cases are told apart only by the exception message text.
-                If Me.ADDomainLDAP.Text <> "" And ex.Message.ToString.Contains("specified domain either does not exist") Then
+                If Me.ADDomainLDAP.Text <> "" And ex.Message.Contains("specified domain either does not exist") Then
                     RadAjaxManager1.Alert("There is an issue communicating with your domain. If you are trying to query a non-trusted domain, please remove the LDAP Filter.")
-                ElseIf ex.Message.ToString.Contains("attribute or value does not exist") Then
+                ElseIf ex.Message.Contains("attribute or value does not exist") Then
 
                     DebugLabel.Text += "<strong>Debug " + DebugCounter.ToString + ": Error executing function 'QueryADGroup()'. There appears to be a permission issue which is raising the exception 'The specified directory service attribute or value does not exist'.</strong><br><br>"
 
@@ -239,8 +235,7 @@ Partial Class admin_securitygroups_testad
         Dim strPhysicalDeliveryOfficeName As String = ""
 
         Dim AccountCount As Int32 = 0
-        Dim ReadADDomains As New DataTable
-        ReadADDomains = Passwordstate.ActiveDirectory.QueryAllDomainsSortedByFQDNLength()
+        Dim ReadADDomains As DataTable = Passwordstate.ActiveDirectory.QueryAllDomainsSortedByFQDNLength()
 
         ' The counter is raised before each line, so the first debug line is numbered 1.
         DebugCounter += 1
@@ -359,14 +354,10 @@ Partial Class admin_securitygroups_testad
         ' Binary to SID
         ' BuildSecString(objUser.Properties("objectSID")(0))
         ' Will return SID in form S-1-5-21-3234623423-35320495-1165678606-5916
-        Dim strSID As String = ""
         Try
-            Dim sid As New SecurityIdentifier(bytes, 0)
-            strSID = sid.ToString()
-            Return strSID
+            Return New SecurityIdentifier(bytes, 0).ToString()
         Catch ex As Exception
-            Dim guid As New Guid(bytes)
-            Return guid.ToString()
+            Return New Guid(bytes).ToString()
         End Try
     End Function
 
@@ -391,8 +382,7 @@ Partial Class admin_securitygroups_testad
     ''' </summary>
     Function ReturnByteAsstribute(ByVal bArr As Byte()) As String
         ' Take Bytearray from Attribute (Byte) and format as string
-        Dim NewSID As Object = New SecurityIdentifier(bArr, 0)
-        Return NewSID.ToString()
+        Return New SecurityIdentifier(bArr, 0).ToString()
     End Function
 
     ''' <summary>
@@ -400,12 +390,11 @@ Partial Class admin_securitygroups_testad
     ''' </summary>
     Public Function GetUsersNetBIOSDomain(ByVal FQDN As String) As String
         Dim NetBIOS As String = ""
-        Dim SelectCommand As String = ""
 
         Dim objConnection As New OleDb.OleDbConnection("Provider=SQLNCLI11;" + System.Configuration.ConfigurationManager.ConnectionStrings("PasswordstateConnectionString").ConnectionString)
         objConnection.Open()
 
-        SelectCommand = "SELECT * FROM [ADDomains] WHERE (FQDN = ?)"
+        Dim SelectCommand As String = "SELECT * FROM [ADDomains] WHERE (FQDN = ?)"
         Dim objCommand As New OleDb.OleDbCommand(SelectCommand, objConnection)
 
         ' OLE DB binds "?" parameters by position, so the name given here is not used for
