@@ -119,18 +119,18 @@ Partial Class admin_securitygroups_testad
             Try
 
                 Dim Authfound As Boolean = False
-                Dim AuthType As Int32 = 1
+                Dim AuthType As AuthenticationTypes = AuthenticationTypes.Secure
                 Dim ADDomainFQDN As String = ADDomainComboBox.SelectedItem.Text
                 Dim ADDomainLDAP As String = Me.ADDomainLDAP.Text
 
                 Dim LDAP As String = ADDomainComboBox.SelectedItem.Attributes("LDAP").ToString
                 If LDAP = "False" Then
-                    AuthType = 2
+                    AuthType = AuthenticationTypes.SecureSocketsLayer
                     ADDomainFQDN += ":636"
                 End If
 
 
-                ' AuthType 1 is AuthenticationTypes.Secure and 2 is SecureSocketsLayer, paired
+                ' AuthType SecureSocketsLayer is paired
                 ' with port 636 when the domain's LDAP attribute is "False". The session
                 ' credentials come from the default domain at first load or from the last domain
                 ' change.
