@@ -64,8 +64,6 @@ Partial Class admin_securitygroups_testad
 
     Sub QueryADDomains()
 
-        Dim strDefaultDomain As String = ""
-
         Dim Counter As Int32 = 0
         Dim DefaultDomain As String = ""
 
@@ -121,7 +119,6 @@ Partial Class admin_securitygroups_testad
                 Dim Authfound As Boolean = False
                 Dim AuthType As AuthenticationTypes = AuthenticationTypes.Secure
                 Dim ADDomainFQDN As String = ADDomainComboBox.SelectedItem.Text
-                Dim ADDomainLDAP As String = Me.ADDomainLDAP.Text
 
                 Dim LDAP As String = ADDomainComboBox.SelectedItem.Attributes("LDAP").ToString
                 If LDAP = "False" Then
@@ -148,7 +145,6 @@ Partial Class admin_securitygroups_testad
                         ' pages of 1000 rather than stopping at the server's size limit.
                         deSearch.PageSize = 1000
                         deSearch.SearchScope = SearchScope.Subtree
-                        deSearch.ServerTimeLimit = deSearch.ServerTimeLimit
                         Dim SecurityGroupWildcard As String = LCase(SecurityGroupName.Text)
                         ' The backslash is escaped first; escaping it later would turn the "\" of
                         ' "\28", "\29" and "\00" into "\5c" as well. Example: "a(b" becomes

@@ -36,7 +36,7 @@ Namespace System.DirectoryServices.AccountManagement
         ''' The object at DistinguishedName if it matches Filter, else Nothing.
         ''' </summary>
         Friend Function Read(ByVal DistinguishedName As String, ByVal Filter As String) As DirectoryEntry
-            Dim Found As List(Of LdapEntry) = Root.Relative(DistinguishedName).Search(Filter, SearchScope.Base, 0, 0)
+            Dim Found As List(Of LdapEntry) = Root.Relative(DistinguishedName).Search(Filter, SearchScope.Base, 0)
             Return If(Found.Count = 0, Nothing, Root.Relative(Found(0)))
         End Function
 
@@ -108,7 +108,7 @@ Namespace System.DirectoryServices.AccountManagement
         ''' The group whose SID is identityValue ("S-1-5-..."); Nothing when none has it.
         ''' </summary>
         Public Shared Function FindByIdentity(ByVal context As PrincipalContext, ByVal identityValue As String) As GroupPrincipal
-            Dim Found As List(Of LdapEntry) = context.Root.Search("(&(objectClass=group)(objectSid=" + identityValue + "))", SearchScope.Subtree, 0, 0)
+            Dim Found As List(Of LdapEntry) = context.Root.Search("(&(objectClass=group)(objectSid=" + identityValue + "))", SearchScope.Subtree, 0)
             Return If(Found.Count = 0, Nothing, New GroupPrincipal(context, context.Root.Relative(Found(0))))
         End Function
 

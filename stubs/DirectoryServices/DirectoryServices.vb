@@ -39,7 +39,7 @@ Namespace System.DirectoryServices
         ''' </summary>
         Public ReadOnly Property Properties As PropertyCollection
             Get
-                If LoadedProperties Is Nothing Then LoadedProperties = New PropertyCollection(Search("(objectClass=*)", SearchScope.Base, 0, 0)(0))
+                If LoadedProperties Is Nothing Then LoadedProperties = New PropertyCollection(Search("(objectClass=*)", SearchScope.Base, 0)(0))
                 Return LoadedProperties
             End Get
         End Property
@@ -66,8 +66,8 @@ Namespace System.DirectoryServices
             Return FoundEntry
         End Function
 
-        Friend Function Search(ByVal Filter As String, ByVal Scope As SearchScope, ByVal PageSize As Integer, ByVal ServerTimeLimit As Integer) As List(Of LdapEntry)
-            Return Ldap.Search(Host, (AuthenticationType And AuthenticationTypes.SecureSocketsLayer) <> 0, UserName, Password, Path.Substring("LDAP://".Length + Host.Length).TrimStart("/"c), Scope, Filter, PageSize, ServerTimeLimit)
+        Friend Function Search(ByVal Filter As String, ByVal Scope As SearchScope, ByVal PageSize As Integer) As List(Of LdapEntry)
+            Return Ldap.Search(Host, (AuthenticationType And AuthenticationTypes.SecureSocketsLayer) <> 0, UserName, Password, Path.Substring("LDAP://".Length + Host.Length).TrimStart("/"c), Scope, Filter, PageSize)
         End Function
 
         Public Sub Dispose() Implements IDisposable.Dispose
@@ -85,10 +85,6 @@ Namespace System.DirectoryServices
         ''' Above 0, the search is paged.
         ''' </summary>
         Public Property PageSize As Integer
-        ''' <summary>
-        ''' Negative: no limit.
-        ''' </summary>
-        Public Property ServerTimeLimit As TimeSpan = TimeSpan.FromSeconds(-1)
 
         Public Sub New(ByVal searchRoot As DirectoryEntry)
             Me.SearchRoot = searchRoot
@@ -96,7 +92,7 @@ Namespace System.DirectoryServices
 
         Public Function FindAll() As SearchResultCollection
             Dim Results As New SearchResultCollection
-            Results.AddRange(SearchRoot.Search(Filter, SearchScope, PageSize, CInt(Math.Max(0, ServerTimeLimit.TotalSeconds))).ConvertAll(Function(Found) New SearchResult(SearchRoot.Relative(Found))))
+            Results.AddRange(SearchRoot.Search(Filter, SearchScope, PageSize).ConvertAll(Function(Found) New SearchResult(SearchRoot.Relative(Found))))
             Return Results
         End Function
 

@@ -17,11 +17,10 @@ Namespace System.DirectoryServices
         ''' PageSize is above 0, bound with the credentials given; referrals are skipped. An empty
         ''' BaseDN stands for the domain's default naming context.
         ''' </summary>
-        Friend Function Search(ByVal Host As String, ByVal SecureSocketsLayer As Boolean, ByVal UserName As String, ByVal Password As String, ByVal BaseDN As String, ByVal Scope As Integer, ByVal Filter As String, ByVal PageSize As Integer, ByVal ServerTimeLimit As Integer) As List(Of LdapEntry)
+        Friend Function Search(ByVal Host As String, ByVal SecureSocketsLayer As Boolean, ByVal UserName As String, ByVal Password As String, ByVal BaseDN As String, ByVal Scope As Integer, ByVal Filter As String, ByVal PageSize As Integer) As List(Of LdapEntry)
             Dim Entries As New List(Of LdapEntry)
             Dim Constraints As New LdapSearchConstraints()
             Constraints.MaxResults = 0
-            Constraints.ServerTimeLimit = ServerTimeLimit
             Dim Cookie() As SByte = {}
             Try
                 SyncLock Connections
