@@ -116,7 +116,7 @@ Partial Class admin_securitygroups_testad
 
             Try
 
-                Dim Authfound As Boolean = False
+                Dim SecurityGroupFound As Boolean = False
                 Dim AuthType As AuthenticationTypes = AuthenticationTypes.Secure
                 Dim ADDomainFQDN As String = ADDomainComboBox.SelectedItem.Text
 
@@ -155,7 +155,7 @@ Partial Class admin_securitygroups_testad
                         Using Results As SearchResultCollection = deSearch.FindAll
                             For Each Result As System.DirectoryServices.SearchResult In Results
 
-                                Authfound = True
+                                SecurityGroupFound = True
 
                                 ' The binary objectSID becomes its "S-1-5-..." string form and is
                                 ' stored as the list item value. FindByIdentity later looks the group
@@ -175,7 +175,7 @@ Partial Class admin_securitygroups_testad
                     End Using
                 End Using
 
-                If Authfound = False Then
+                If SecurityGroupFound = False Then
                     StatusLabel.Text = "Status: Security Group not found"
                 Else
                     StatusLabel.Text = "Status: Records found"
