@@ -239,9 +239,7 @@ Partial Class admin_securitygroups_testad
         DebugCounter += 1
         DebugLabel.Text += "Debug " + DebugCounter.ToString + ": FQDN = " + HttpUtility.HtmlEncode(FQDN) + ", ObjectSID = " + HttpUtility.HtmlEncode(ObjectSID) + "<br><br>"
 
-        ' Declared as Object, so the FindByIdentity call below is bound at run time on the
-        ' PrincipalContext it holds.
-        Dim ctx As Object = New Object
+        Dim ctx As System.DirectoryServices.AccountManagement.PrincipalContext
 
         If LDAP = "True" Then
             ctx = New System.DirectoryServices.AccountManagement.PrincipalContext(System.DirectoryServices.AccountManagement.ContextType.Domain, FQDN, Session("PrivilegedAccountUserName").ToString, Session("PrivilegedAccountPassword").ToString)
