@@ -420,7 +420,6 @@ Partial Class admin_securitygroups_testad
         Else
 
             DebugCounter = 0
-            DebugLabel.Text = ""
 
             ' Stores the search text, not the selected group's name.
             Session("SecurityGroupName") = SecurityGroupName.Text
